@@ -1,0 +1,64 @@
+Imports System.Globalization
+Imports SelnoTra
+
+' Runs against the SQL Server stand-in on a fresh database of stubs/SqlServer/SamplePeople.sql.
+<TestFixture, Apartment(Threading.ApartmentState.STA)>
+Public Class MainTests
+
+    <Test>
+    Public Sub StartListsThePeopleOfCompany2()
+        Using main As New frmMain
+            main.Show()
+            CollectionAssert.AreEqual({"Ali Rezaei", "Karimi", "Maryam Hosseini"}, main.cmbPersonnels.Items)
+            CollectionAssert.AreEqual({"1", "2", "5"}, main.cmbiId.Items)
+            Assert.AreEqual("Impoer & Export (" & Environment.MachineName & ")", main.Text)
+        End Using
+    End Sub
+
+    <Test>
+    Public Sub ImportOpensTheWizardForTheSelectedPerson()
+        Dim pc As New PersianCalendar
+        Using main As New frmMain
+            main.Show()
+            main.cmbPersonnels.SelectedIndex = 1
+            main.Button1.PerformClick()
+            Dim wizard As NorvivexWabManager.ImportWizard = main.OwnedForms.OfType(Of NorvivexWabManager.ImportWizard).Single()
+            StringAssert.Contains("Server: " & Environment.MachineName & vbCrLf & "Person id: 2", wizard.Controls(0).Text)
+            Assert.AreEqual(pc.GetYear(Now) * 10000 + pc.GetMonth(Now) * 100 + pc.GetDayOfMonth(Now), wizard.PersianDate)
+            Assert.IsFalse(main.cmbPersonnels.Enabled)
+
+            main.btnrefresh.PerformClick()
+            Assert.IsTrue(main.cmbPersonnels.Enabled)
+        End Using
+    End Sub
+
+    <Test>
+    Public Sub ExportOpensTheWizardForTheServer()
+        Using main As New frmMain
+            main.Show()
+            main.Button2.PerformClick()
+            Dim wizard As NorvivexWabManager.ExportWizard = main.OwnedForms.OfType(Of NorvivexWabManager.ExportWizard).Single()
+            StringAssert.StartsWith("Server: " & Environment.MachineName & vbCrLf, wizard.Controls(0).Text)
+        End Using
+    End Sub
+
+    <Test>
+    Public Sub ChangeServerReloadsFromTheChosenServer()
+        Using main As New frmMain, timer As New Timer With {.Interval = 200}
+            main.Show()
+            main.cmbPersonnels.Items.Clear()
+            ' Answers the modal dialog once it is up.
+            AddHandler timer.Tick, Sub()
+                                       Dim dlg As frmChooseServer = Application.OpenForms.OfType(Of frmChooseServer).FirstOrDefault(Function(f) f.Visible)
+                                       If dlg Is Nothing Then Return
+                                       timer.Stop()
+                                       dlg.ServerNameMTB.Text = "."
+                                       dlg.OK_Button.PerformClick()
+                                   End Sub
+            timer.Start()
+            main.btnServer.PerformClick()
+            Assert.AreEqual("Impoer & Export (.)", main.Text)
+            Assert.AreEqual(3, main.cmbPersonnels.Items.Count)
+        End Using
+    End Sub
+End Class
