@@ -22,4 +22,18 @@ Public Class ChooseServerTests
             Assert.AreEqual("DbHost9", dlg.ServerNameMTB.Text)
         End Using
     End Sub
+
+    <Test>
+    Public Sub FailedSearchKeepsTheList()
+        Using dlg As New frmChooseServer
+            dlg.Show()
+            dlg.ServerNamesLV.Items.Add("DbHost3")
+            dlg.BtnRefresh.PerformClick()
+            ' No network search is to be had here, so each one fails.
+            Do While dlg.bwRefresh.IsBusy OrElse dlg.PictureBox1.Visible
+                Application.DoEvents()
+            Loop
+            Assert.AreEqual(1, dlg.ServerNamesLV.Items.Count)
+        End Using
+    End Sub
 End Class

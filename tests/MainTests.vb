@@ -33,6 +33,18 @@ Public Class MainTests
     End Sub
 
     <Test>
+    Public Sub ImportWithANonNumericIdFallsBackToPerson1()
+        Using main As New frmMain
+            main.Show()
+            main.cmbiId.Items(2) = "x"
+            main.cmbPersonnels.SelectedIndex = 2
+            main.Button1.PerformClick()
+            Dim wizard As NorvivexWabManager.ImportWizard = main.OwnedForms.OfType(Of NorvivexWabManager.ImportWizard).Single()
+            StringAssert.Contains("Person id: 1" & vbCrLf, wizard.Controls(0).Text)
+        End Using
+    End Sub
+
+    <Test>
     Public Sub ExportOpensTheWizardForTheServer()
         Using main As New frmMain
             main.Show()
@@ -44,21 +56,30 @@ Public Class MainTests
 
     <Test>
     Public Sub ChangeServerReloadsFromTheChosenServer()
-        Using main As New frmMain, timer As New Timer With {.Interval = 200}
+        Using main As New frmMain
             main.Show()
             main.cmbPersonnels.Items.Clear()
-            ' Answers the modal dialog once it is up.
+            ChangeServer(main, ".", ok:=True)
+            Assert.AreEqual("Impoer & Export (.)", main.Text)
+            Assert.AreEqual(3, main.cmbPersonnels.Items.Count)
+
+            ChangeServer(main, Environment.MachineName, ok:=False)
+            Assert.AreEqual("Impoer & Export (.)", main.Text)
+        End Using
+    End Sub
+
+    ''' <summary>Clicks "Chanse Server" and answers the modal dialog with the name, then OK or Cancel.</summary>
+    Private Sub ChangeServer(ByVal main As frmMain, ByVal server As String, ByVal ok As Boolean)
+        Using timer As New Timer With {.Interval = 200}
             AddHandler timer.Tick, Sub()
                                        Dim dlg As frmChooseServer = Application.OpenForms.OfType(Of frmChooseServer).FirstOrDefault(Function(f) f.Visible)
                                        If dlg Is Nothing Then Return
                                        timer.Stop()
-                                       dlg.ServerNameMTB.Text = "."
-                                       dlg.OK_Button.PerformClick()
+                                       dlg.ServerNameMTB.Text = server
+                                       If ok Then dlg.OK_Button.PerformClick() Else dlg.Cancel_Button.PerformClick()
                                    End Sub
             timer.Start()
             main.btnServer.PerformClick()
-            Assert.AreEqual("Impoer & Export (.)", main.Text)
-            Assert.AreEqual(3, main.cmbPersonnels.Items.Count)
         End Using
     End Sub
 End Class
