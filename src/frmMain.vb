@@ -113,6 +113,7 @@ Public Class frmMain
             dr = cmd.ExecuteReader
         Catch ex As Exception
             MsgBox(ex.Message)
+            con.Close()
             Exit Sub
         End Try
         name = ""
@@ -125,6 +126,8 @@ Public Class frmMain
                 cmbiId.Items.Add(dr("iId").ToString)
             Loop
         End If
+        dr.Close()
+        con.Close()
         Me.Text = "Impoer & Export (" + m_sServer + ")"
         cmbPersonnels.Enabled = True
     End Sub

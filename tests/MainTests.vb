@@ -1,4 +1,5 @@
 Imports System.Globalization
+Imports System.Net.NetworkInformation
 Imports SelnoTra
 
 ' Runs against the SQL Server stand-in on a fresh database of stubs/SqlServer/SamplePeople.sql.
@@ -14,6 +15,21 @@ Public Class MainTests
             Assert.AreEqual("Impoer & Export (" & Environment.MachineName & ")", main.Text)
         End Using
     End Sub
+
+    <Test>
+    Public Sub RefreshGivesItsConnectionBack()
+        Using main As New frmMain
+            main.Show()
+            Dim before As Integer = ServerConnections()
+            main.btnrefresh.PerformClick()
+            main.btnrefresh.PerformClick()
+            Assert.LessOrEqual(ServerConnections(), before)
+        End Using
+    End Sub
+
+    Private Function ServerConnections() As Integer
+        Return IPGlobalProperties.GetIPGlobalProperties().GetActiveTcpConnections().Count(Function(c) c.RemoteEndPoint.Port = 1433)
+    End Function
 
     <Test>
     Public Sub ImportOpensTheWizardForTheSelectedPerson()
