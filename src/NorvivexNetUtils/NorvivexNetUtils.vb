@@ -171,94 +171,94 @@ Public Structure TUser0
  End Structure
  
  Public Structure TUser1
-     Dim ptrName As Long
-     Dim ptrPassword As Long
-     Dim dwPasswordAge As Long
-     Dim dwPriv As Long
-     Dim ptrHomeDir As Long
-     Dim ptrComment As Long
-     Dim dwFlags As Long
-     Dim ptrScriptPath As Long
+     Dim ptrName As Integer
+     Dim ptrPassword As Integer
+     Dim dwPasswordAge As Integer
+     Dim dwPriv As Integer
+     Dim ptrHomeDir As Integer
+     Dim ptrComment As Integer
+     Dim dwFlags As Integer
+     Dim ptrScriptPath As Integer
  End Structure
  
- Public Declare Function NetGetDCName Lib "NETAPI32.DLL" (ByVal ServerName As Byte, _
-                                                         ByVal DomainName As Byte, _
-                                                         ByVal DCNPtr As Long) As Long
+ Public Declare Function NetGetDCName Lib "NETAPI32.DLL" (ByRef ServerName As Byte, _
+                                                         ByRef DomainName As Byte, _
+                                                         ByRef DCNPtr As Integer) As Integer
  
- Public Declare Function NetUserDel Lib "NETAPI32.DLL" (ByVal ServerName As Byte, _
-                                                       ByVal UserName As Byte) As Long
+ Public Declare Function NetUserDel Lib "NETAPI32.DLL" (ByRef ServerName As Byte, _
+                                                       ByRef UserName As Byte) As Integer
  
- Public Declare Function NetGroupAddUser Lib "NETAPI32.DLL" (ByVal ServerName As Byte, _
-                                                           ByVal GroupName As Byte, _
-                                                           ByVal UserName As Byte) As Long
+ Public Declare Function NetGroupAddUser Lib "NETAPI32.DLL" (ByRef ServerName As Byte, _
+                                                           ByRef GroupName As Byte, _
+                                                           ByRef UserName As Byte) As Integer
  
- Public Declare Function NetGroupDelUser Lib "NETAPI32.DLL" (ByVal ServerName As Byte, _
-                                                           ByVal GroupName As Byte, _
-                                                           ByVal UserName As Byte) As Long
+ Public Declare Function NetGroupDelUser Lib "NETAPI32.DLL" (ByRef ServerName As Byte, _
+                                                           ByRef GroupName As Byte, _
+                                                           ByRef UserName As Byte) As Integer
  
  Public Declare Function NetUserAdd1 Lib "NETAPI32.DLL" Alias "NetUserAdd" _
-                                      (ByVal ServerName As Byte, _
-                                       ByVal Level As Long, _
-                                       Buffer As TUser1, _
-                                       ByVal ParmError As Long) As Long
+                                      (ByRef ServerName As Byte, _
+                                       ByVal Level As Integer, _
+                                       ByRef Buffer As TUser1, _
+                                       ByRef ParmError As Integer) As Integer
  
   
  Public Declare Function NetUserEnum0 Lib "NETAPI32.DLL" Alias "NetUserEnum" _
-                                     (ByVal ServerName As Byte, _
-                                      ByVal Level As Long, _
-                                      ByVal lFilter As Long, _
-                                      ByVal Buffer As Long, _
-                                      ByVal PrefMaxLen As Long, _
-                                      ByVal EntriesRead As Long, _
-                                      ByVal TotalEntries As Long, _
-                                      ByVal ResumeHandle As Long) As Long
+                                     (ByRef ServerName As Byte, _
+                                      ByVal Level As Integer, _
+                                      ByVal lFilter As Integer, _
+                                      ByRef Buffer As Integer, _
+                                      ByVal PrefMaxLen As Integer, _
+                                      ByRef EntriesRead As Integer, _
+                                      ByRef TotalEntries As Integer, _
+                                      ByRef ResumeHandle As Integer) As Integer
 
  Public Declare Function NetGroupEnumUsers0 Lib "NETAPI32.DLL" Alias "NetGroupGetUsers" _
-                                        (ByVal ServerName As Byte, _
-                                         ByVal GroupName As Byte, _
-                                         ByVal Level As Long, _
-                                         ByVal Buffer As Long, _
-                                         ByVal PrefMaxLen As Long, _
-                                         ByVal EntriesRead As Long, _
-                                         ByVal TotalEntries As Long, _
-                                         ByVal ResumeHandle As Long) As Long
+                                        (ByRef ServerName As Byte, _
+                                         ByRef GroupName As Byte, _
+                                         ByVal Level As Integer, _
+                                         ByRef Buffer As Integer, _
+                                         ByVal PrefMaxLen As Integer, _
+                                         ByRef EntriesRead As Integer, _
+                                         ByRef TotalEntries As Integer, _
+                                         ByRef ResumeHandle As Integer) As Integer
  
  
  Public Declare Function NetGroupEnum0 Lib "NETAPI32.DLL" Alias "NetGroupEnum" _
-                                       (ByVal ServerName As Byte, _
-                                        ByVal Level As Long, _
-                                        ByVal Buffer As Long, _
-                                        ByVal PrefMaxLen As Long, _
-                                        ByVal EntriesRead As Long, _
-                                        ByVal TotalEntries As Long, _
-                                        ByVal ResumeHandle As Long) As Long
+                                       (ByRef ServerName As Byte, _
+                                        ByVal Level As Integer, _
+                                        ByRef Buffer As Integer, _
+                                        ByVal PrefMaxLen As Integer, _
+                                        ByRef EntriesRead As Integer, _
+                                        ByRef TotalEntries As Integer, _
+                                        ByRef ResumeHandle As Integer) As Integer
  
  Public Declare Function NetUserGetGroups0 Lib "NETAPI32.DLL" Alias "NetUserGetGroups" _
-                                      (ByVal ServerName As Byte, _
-                                       ByVal UserName As Byte, _
-                                       ByVal Level As Long, _
-                                       ByVal Buffer As Long, _
-                                       ByVal PrefMaxLen As Long, _
-                                       ByVal EntriesRead As Long, _
-                                       ByVal TotalEntries As Long) As Long
+                                      (ByRef ServerName As Byte, _
+                                       ByRef UserName As Byte, _
+                                       ByVal Level As Integer, _
+                                       ByRef Buffer As Integer, _
+                                       ByVal PrefMaxLen As Integer, _
+                                       ByRef EntriesRead As Integer, _
+                                       ByRef TotalEntries As Integer) As Integer
  
  Public Declare Function NetApiBufferFree Lib "NETAPI32.DLL" _
   (ByVal Ptr As Long) As Long
  
  Public Declare Function NetAPIBufferAllocate Lib "NETAPI32.DLL" Alias "NetApiBufferAllocate" _
-  (ByVal ByteCount As Long, ByVal Ptr As Long) As Long
+  (ByVal ByteCount As Integer, ByRef Ptr As Integer) As Integer
  
  Public Declare Function PtrToStr Lib "Kernel32" Alias "lstrcpyW" _
-  (RetVal As Byte, ByVal Ptr As Long) As Long
+  (ByRef RetVal As Byte, ByVal Ptr As Integer) As Integer
  
  Public Declare Function StrToPtr Lib "Kernel32" Alias "lstrcpyW" _
-  (ByVal Ptr As Long, ByVal Source As Byte) As Long
+  (ByVal Ptr As Integer, ByRef Source As Byte) As Integer
  
  Public Declare Function PtrToInt Lib "Kernel32" Alias "lstrcpynW" _
-  (RetVal As Long, ByVal Ptr As Long, ByVal nCharCount As Long) As Long
+  (ByRef RetVal As Integer, ByVal Ptr As Integer, ByVal nCharCount As Integer) As Integer
  
  Public Declare Function StrLen Lib "Kernel32" Alias "lstrlenW" _
-  (ByVal Ptr As Long) As Long
+  (ByVal Ptr As Integer) As Integer
  
  Public Function AddUserToGroup(ByVal SName As String, ByVal GName As String, ByVal UName As String) As Long
      Dim Servername As Byte()
@@ -266,11 +266,10 @@ Public Structure TUser0
      Dim Username As Byte()
      Dim Rs As Long
      
-     ' A trailing NUL ends each name for the API. Encoding.ASCII turns any non-ASCII character
-     ' into "?", so such names reach the server altered.
-     Servername = System.Text.Encoding.ASCII.GetBytes(SName & vbNullChar)
-     Groupname = System.Text.Encoding.ASCII.GetBytes(GName & vbNullChar)
-     Username = System.Text.Encoding.ASCII.GetBytes(UName & vbNullChar)
+     ' A trailing NUL ends each name for the API, which reads them as UTF-16.
+     Servername = System.Text.Encoding.Unicode.GetBytes(SName & vbNullChar)
+     Groupname = System.Text.Encoding.Unicode.GetBytes(GName & vbNullChar)
+     Username = System.Text.Encoding.Unicode.GetBytes(UName & vbNullChar)
      
      Rs = NetGroupAddUser(Servername(0), Groupname(0), Username(0))
      ' NetGroupAddUser works on global groups; 2220 means no such group exists on the server.
@@ -286,8 +285,8 @@ Public Structure TUser0
      Dim Servername As Byte()
      Dim Username As Byte()
      
-     Username = System.Text.Encoding.ASCII.GetBytes(UName & vbNullChar)
-     Servername = System.Text.Encoding.ASCII.GetBytes(SName & vbNullChar)
+     Username = System.Text.Encoding.Unicode.GetBytes(UName & vbNullChar)
+     Servername = System.Text.Encoding.Unicode.GetBytes(SName & vbNullChar)
      
      
      ' Returns the status of NetUserDel unchanged: 0 if the account was removed.
@@ -302,9 +301,9 @@ Public Structure TUser0
      Dim Username As Byte()
      Dim Rs As Long
      
-     Servername = System.Text.Encoding.ASCII.GetBytes(SName & vbNullChar)
-     Groupname = System.Text.Encoding.ASCII.GetBytes(GName & vbNullChar)
-     Username = System.Text.Encoding.ASCII.GetBytes(UName & vbNullChar)
+     Servername = System.Text.Encoding.Unicode.GetBytes(SName & vbNullChar)
+     Groupname = System.Text.Encoding.Unicode.GetBytes(GName & vbNullChar)
+     Username = System.Text.Encoding.Unicode.GetBytes(UName & vbNullChar)
      
      Rs = NetGroupDelUser(Servername(0), Groupname(0), Username(0))
      If Rs = 2220 Then   'no such user group
@@ -316,23 +315,23 @@ Public Structure TUser0
 Public Function EnumerateGroups(ByVal SName As String, ByVal UName As String) As Long
  Dim Servername As Byte()
  Dim Username As Byte()
- Dim ptrBuf As Long
+ Dim ptrBuf As Integer
  Dim sBuf(99) As Byte
  Dim sGroup As String
  Dim Munge As MungeLong
  Dim Scratch As MungeInt
- Dim pref As Long
- Dim read As Long
- Dim total As Long
+ Dim pref As Integer
+ Dim read As Integer
+ Dim total As Integer
  Dim rs As Long
  Dim start As Integer
  Dim ii As Integer
  Dim ent As Integer
- Dim [Resume] As Long
+ Dim [Resume] As Integer
  
- Servername = System.Text.Encoding.ASCII.GetBytes(SName & vbNullChar)
+ Servername = System.Text.Encoding.Unicode.GetBytes(SName & vbNullChar)
  'The username is blank if this function is called to enumerate users, it is the name of a user if we are extracting user groups
- Username = System.Text.Encoding.ASCII.GetBytes(UName & vbNullChar)
+ Username = System.Text.Encoding.Unicode.GetBytes(UName & vbNullChar)
  ' Preferred maximum of 255 bytes per call, so long lists arrive over several passes of the Do
  ' loop.
  pref = 255
@@ -343,7 +342,8 @@ Public Function EnumerateGroups(ByVal SName As String, ByVal UName As String) As
      If UName = "" Then
          rs = NetGroupEnum0(Servername(0), 0, ptrBuf, pref, read, total, [Resume])
      Else
-         rs = NetUserGetGroups0(Servername(0), Username(0), 0, ptrBuf, pref, read, total)
+         ' NetUserGetGroups has no resume handle, so it is asked for the whole list at once (-1).
+         rs = NetUserGetGroups0(Servername(0), Username(0), 0, ptrBuf, -1, read, total)
      End If
      
      ' The function's result is the status of the last call made, so success means 0 and an early
@@ -364,16 +364,17 @@ Public Function EnumerateGroups(ByVal SName As String, ByVal UName As String) As
          rs = PtrToInt(Scratch.XHi, ptrBuf + ((ii - 1) * 4) + 2, 2)
          rs = PtrToInt(Scratch.XLo, ptrBuf + ((ii - 1) * 4), 2)
          rs = PtrToInt(Scratch.XHi, ptrBuf + ((ii - 1) * 4) + 2, 2)
+         Munge.X = (Scratch.XHi << 16) Or Scratch.XLo
          rs = PtrToStr(sBuf(0), Munge.X)
          
          ' Cut to the string length at the source pointer, so bytes left in sBuf from a longer
          ' earlier name are discarded.
-         sGroup = Left(System.Text.Encoding.ASCII.GetString(sBuf), StrLen(Munge.X))
+         sGroup = Left(System.Text.Encoding.Unicode.GetString(sBuf), StrLen(Munge.X))
          Debug.Print("Group: " & sGroup)
      Next
+     rs = NetApiBufferFree(ptrBuf)
  Loop While read <> total
  
- rs = NetApiBufferFree(ptrBuf)
 
 
 End Function
@@ -440,15 +441,16 @@ Public Function EnumerateUsers(ByVal SName As String, ByVal GName As String) As 
             rs = PtrToInt(Scratch.XHi, ptrBuf + ((ii - 1) * 4) + 2, 2)
             rs = PtrToInt(Scratch.XLo, ptrBuf + ((ii - 1) * 4), 2)
             rs = PtrToInt(Scratch.XHi, ptrBuf + ((ii - 1) * 4) + 2, 2)
+            Munge.X = (Scratch.XHi << 16) Or Scratch.XLo
             rs = PtrToStr(sBuf(0), Munge.X)
             
-            sUser = Left(System.Text.Encoding.ASCII.GetString(sBuf), StrLen(Munge.X))
+            sUser = Left(System.Text.Encoding.Unicode.GetString(sBuf), StrLen(Munge.X))
             Temp.Add(sUser)
         Next
+        rs = NetApiBufferFree(ptrBuf)
 
     Loop While read <> total
     
-    rs = NetApiBufferFree(ptrBuf)
     EnumerateUsers = Temp
 
 
@@ -460,15 +462,15 @@ End Function
      '# In : Machine, Domain Name
      '#######################################################################
      Dim RV As Long
-     Dim Buffer As Long
+     Dim Buffer As Integer
      Dim Machine As Byte()
      Dim Domain As Byte()
      ' Receives the controller name; the bytes are copied from the buffer that NetGetDCName
      ' returns.
      Dim DCName(0 To 100) As Byte
      
-     Machine = System.Text.Encoding.ASCII.GetBytes(MName & vbNullChar)
-     Domain = System.Text.Encoding.ASCII.GetBytes(DName & vbNullChar)
+     Machine = System.Text.Encoding.Unicode.GetBytes(MName & vbNullChar)
+     Domain = System.Text.Encoding.Unicode.GetBytes(DName & vbNullChar)
      
      RV = NetGetDCName(Machine(0), Domain(0), Buffer)
      
@@ -482,7 +484,7 @@ End Function
      ' Released only after the name has been copied out of the API buffer into DCName.
      RV = NetApiBufferFree(Buffer)
      
-     GetPrimaryDCName = System.Text.Encoding.ASCII.GetString(DCName)
+     GetPrimaryDCName = Split(System.Text.Encoding.Unicode.GetString(DCName), vbNullChar)(0)
  
  End Function
  
@@ -491,17 +493,17 @@ End Function
      Dim Username As Byte()
      Dim Password As Byte()
      Dim Uif As TUser1
-     Dim plErr As Long
-     Dim ptrName As Long
-     Dim ptrPWD As Long
+     Dim plErr As Integer
+     Dim ptrName As Integer
+     Dim ptrPWD As Integer
      Dim rs As Long
      
-     Servername = System.Text.Encoding.ASCII.GetBytes(SName & vbNullChar)
-     Username = System.Text.Encoding.ASCII.GetBytes(UName & vbNullChar)
-     Password = System.Text.Encoding.ASCII.GetBytes(PWD & vbNullChar)
+     Servername = System.Text.Encoding.Unicode.GetBytes(SName & vbNullChar)
+     Username = System.Text.Encoding.Unicode.GetBytes(UName & vbNullChar)
+     Password = System.Text.Encoding.Unicode.GetBytes(PWD & vbNullChar)
      
      ' Each size is UBound + 1, the byte count including the terminator; for example, "bob" gives
-     ' 4 bytes.
+     ' 8 bytes.
      rs = NetAPIBufferAllocate(UBound(Username) + 1, ptrName)
      rs = NetAPIBufferAllocate(UBound(Password) + 1, ptrPWD)
      
@@ -556,8 +558,9 @@ End Function
         Value.bstr = SysAllocString(lpszString)
         Temp = VariantType.Null
         RtlMoveMemory(Temp, Value, 16)
-        ' Order matters: Temp is filled from Value before VariantClear releases the BSTR held in
-        ' Value.
+        ' Filling Temp hands the BSTR to the marshaler, which frees it after the copy, so Value is
+        ' emptied and VariantClear does not free it a second time.
+        Value.vt = VariantType.Empty
         VariantClear(Value)
         PointerToString = CStr(Temp)
     End Function
