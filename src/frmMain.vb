@@ -34,7 +34,7 @@ Public Class frmMain
 
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
-        Dim newImpoer As NorvivexWabManager.ImportWizard
+        Dim newImport As NorvivexWabManager.ImportWizard
         Dim pc As System.Globalization.PersianCalendar
         Dim iPersonId As Integer = 1
         If cmbPersonnels.SelectedIndex = -1 Then
@@ -52,12 +52,12 @@ Public Class frmMain
 
         ' Stays disabled until RefreshPersonnel re-enables it.
         cmbPersonnels.Enabled = False
-        newImpoer = New NorvivexWabManager.ImportWizard(Application.StartupPath, m_sServer, iPersonId)
+        newImport = New NorvivexWabManager.ImportWizard(Application.StartupPath, m_sServer, iPersonId)
         pc = New System.Globalization.PersianCalendar
         ' Packs the Persian date as year*10000 + month*100 + day; e.g. year 1, month 2, day 3
         ' gives 10203.
-        newImpoer.PersianDate = ((pc.GetYear(Now) * 100) + pc.GetMonth(Now)) * 100 + pc.GetDayOfMonth(Now)
-        newImpoer.Show(Me)
+        newImport.PersianDate = ((pc.GetYear(Now) * 100) + pc.GetMonth(Now)) * 100 + pc.GetDayOfMonth(Now)
+        newImport.Show(Me)
 
     End Sub
 
