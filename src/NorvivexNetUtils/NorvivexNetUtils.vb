@@ -415,7 +415,7 @@ Public Function EnumerateUsers(ByVal SName As String, ByVal GName As String) As 
     Do
         If GName = "" Then
             'always in the domain I always use a domain
-            rs = NetUserEnum0(Servername(0), 0, 2, ptrBuf, pref, read, total, [Resume])
+            rs = NetUserEnum0(Servername(0), 0, FILTER_NORMAL_ACCOUNT, ptrBuf, pref, read, total, [Resume])
         Else
             rs = NetGroupEnumUsers0(Servername(0), Groupname(0), 0, ptrBuf, pref, read, total, [Resume])
         End If
@@ -475,7 +475,7 @@ End Function
      RV = NetGetDCName(Machine(0), Domain(0), Buffer)
      
      ' Any nonzero status returns an empty string instead of a name.
-     If RV <> 0 Then
+     If RV <> ERROR_SUCCESS Then
         Debug.Print("Error: " & RV)
         Return ""
      End If
@@ -531,7 +531,7 @@ End Function
      AddUser = rs
      
      ' On failure plErr holds the index of the parameter that NetUserAdd rejected.
-     If rs <> 0 Then
+     If rs <> ERROR_SUCCESS Then
          Debug.Print("Error " & rs & " in parameter " & plErr & " when adding user " & UName)
      End If
      
