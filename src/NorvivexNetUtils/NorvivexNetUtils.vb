@@ -324,9 +324,7 @@ Public Function EnumerateGroups(ByVal SName As String, ByVal UName As String) As
  Dim read As Integer
  Dim total As Integer
  Dim rs As Long
- Dim start As Integer
  Dim ii As Integer
- Dim ent As Integer
  Dim [Resume] As Integer
  
  Servername = System.Text.Encoding.Unicode.GetBytes(SName & vbNullChar)
@@ -351,17 +349,13 @@ Public Function EnumerateGroups(ByVal SName As String, ByVal UName As String) As
      EnumerateGroups = rs
  
      If rs <> ERROR_SUCCESS And rs <> ERROR_MORE_DATA Then
-         Debug.Print("Error " & rs & " enumerating group " & CStr(read) & " of " & CStr(total))
+         Debug.Print("Error " & rs & " enumerating group " & read & " of " & total)
          Exit Function
      End If
      
-     start = 1
-     ent = read
-     For ii = start To ent
+     For ii = 1 To read
          ' Entry ii sits at ptrBuf + (ii - 1) * 4; for example, the third entry is at offset 8.
          ' Its low and high 16-bit halves are read separately, at +0 and +2.
-         rs = PtrToInt(Scratch.XLo, ptrBuf + ((ii - 1) * 4), 2)
-         rs = PtrToInt(Scratch.XHi, ptrBuf + ((ii - 1) * 4) + 2, 2)
          rs = PtrToInt(Scratch.XLo, ptrBuf + ((ii - 1) * 4), 2)
          rs = PtrToInt(Scratch.XHi, ptrBuf + ((ii - 1) * 4) + 2, 2)
          Munge.X = (Scratch.XHi << 16) Or Scratch.XLo
@@ -392,9 +386,7 @@ Public Function EnumerateUsers(ByVal SName As String, ByVal GName As String) As 
     Dim read As Integer
     Dim total As Integer
     Dim rs As Integer
-    Dim start As Integer
     Dim ii As Short
-    Dim ent As Short
     Dim [Resume] As Integer
     Dim Temp As System.Collections.ArrayList
 
@@ -425,7 +417,7 @@ Public Function EnumerateUsers(ByVal SName As String, ByVal GName As String) As 
         EnumerateUsers = Temp
     
         If rs <> ERROR_SUCCESS And rs <> ERROR_MORE_DATA Then
-            Debug.Print("Error " & rs & " enumerating user " & CStr(read) & " of " & CStr(total))
+            Debug.Print("Error " & rs & " enumerating user " & read & " of " & total)
             ' 2220 means the group was not found; these calls address global groups only.
             If rs = 2220 Then   'no such user group
                 Debug.Print("There is no **GLOBAL** group '" & GName & "'")
@@ -433,12 +425,7 @@ Public Function EnumerateUsers(ByVal SName As String, ByVal GName As String) As 
             Exit Function
         End If
         
-        start = 1
-        ent = read
-            
-        For ii = start To ent
-            rs = PtrToInt(Scratch.XLo, ptrBuf + ((ii - 1) * 4), 2)
-            rs = PtrToInt(Scratch.XHi, ptrBuf + ((ii - 1) * 4) + 2, 2)
+        For ii = 1 To read
             rs = PtrToInt(Scratch.XLo, ptrBuf + ((ii - 1) * 4), 2)
             rs = PtrToInt(Scratch.XHi, ptrBuf + ((ii - 1) * 4) + 2, 2)
             Munge.X = (Scratch.XHi << 16) Or Scratch.XLo
@@ -613,7 +600,7 @@ End Function
                     siPointer = siPointer + SIZE_SI_101
                 Next
             Else
-                MsgBox("NetServerEnum failed: " & CStr(netRet))
+                MsgBox("NetServerEnum failed: " & netRet)
             End If
 
             ' Freed every pass, after all entries have been copied into Temp, because each
@@ -688,7 +675,7 @@ Public Function EnumNetServer() As System.Collections.ArrayList
                     siPointer = siPointer + SIZE_SI_101
                 Next
             Else
-                MsgBox("NetServerEnum failed: " & CStr(netRet))
+                MsgBox("NetServerEnum failed: " & netRet)
             End If
 
             NetApiBufferFree(bufPointer)
