@@ -213,7 +213,7 @@ Public Structure TUser0
                                       ByRef TotalEntries As Integer, _
                                       ByRef ResumeHandle As Integer) As Integer
 
- Public Declare Function NetGroupEnumUsers0 Lib "NETAPI32.DLL" Alias "NetGroupGetUsers" _
+ Public Declare Function NetGroupGetUsers0 Lib "NETAPI32.DLL" Alias "NetGroupGetUsers" _
                                         (ByRef ServerName As Byte, _
                                          ByRef GroupName As Byte, _
                                          ByVal Level As Integer, _
@@ -328,7 +328,7 @@ Public Function EnumerateGroups(ByVal SName As String, ByVal UName As String) As
  Dim [Resume] As Integer
  
  Servername = System.Text.Encoding.Unicode.GetBytes(SName & vbNullChar)
- 'The username is blank if this function is called to enumerate users, it is the name of a user if we are extracting user groups
+ 'The username is blank if this function is called to enumerate the server's groups, it is the name of a user if we are extracting user groups
  Username = System.Text.Encoding.Unicode.GetBytes(UName & vbNullChar)
  ' Preferred maximum of 255 bytes per call, so long lists arrive over several passes of the Do
  ' loop.
@@ -393,8 +393,7 @@ Public Function EnumerateUsers(ByVal SName As String, ByVal GName As String) As 
     
     ' "(local)" in any letter case is replaced by this machine's name before the call.
     If UCase(SName) = "(LOCAL)" Then SName = My.Computer.Name
-    ' Unlike the other methods, names here are encoded as UTF-16, the form the wide-character API
-    ' reads.
+    ' Names are encoded as UTF-16, the form the wide-character API reads.
     Servername = System.Text.Encoding.Unicode.GetBytes(SName & vbNullChar)
 
     
@@ -409,7 +408,7 @@ Public Function EnumerateUsers(ByVal SName As String, ByVal GName As String) As 
             'always in the domain I always use a domain
             rs = NetUserEnum0(Servername(0), 0, FILTER_NORMAL_ACCOUNT, ptrBuf, pref, read, total, [Resume])
         Else
-            rs = NetGroupEnumUsers0(Servername(0), Groupname(0), 0, ptrBuf, pref, read, total, [Resume])
+            rs = NetGroupGetUsers0(Servername(0), Groupname(0), 0, ptrBuf, pref, read, total, [Resume])
         End If
         
         ' Assigned before the status check, so an error exit still returns the names gathered on
